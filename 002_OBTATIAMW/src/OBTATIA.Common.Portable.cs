@@ -218,7 +218,11 @@ namespace OBTATIA.MW
                     // Serializes into a UTF-8 memory stream and rewinds it so the XML text can be
                     // read back as a string.
                     writer.Formatting = Formatting.Indented;
-                    XmlSerializer xs = new XmlSerializer(typeof(SqlParameter[]));
+                    // SqlValue repeats Value as a System.Data.SqlTypes object, which XmlSerializer
+                    // cannot write through an object-typed property, so only Value is written.
+                    XmlAttributeOverrides overrides = new XmlAttributeOverrides();
+                    overrides.Add(typeof(SqlParameter), "SqlValue", new XmlAttributes { XmlIgnore = true });
+                    XmlSerializer xs = new XmlSerializer(typeof(SqlParameter[]), overrides);
                     xs.Serialize(writer, oracleParam);
                     ms.Position = 0;
                     using (StreamReader sr = new StreamReader(ms)) 
