@@ -13,7 +13,7 @@ for tests in 001_My/tests/bin/Debug/net48/App.Tests.dll \
              002_OBTATIAMW/tests/bin/Debug/net48/OBTATIA.MW.Tests.dll \
              003_rfidreaderapi/tests/bin/Debug/net48/rfid.reader.api.Tests.dll; do
     name=$(basename "$tests" .dll)
-    (cd "$(dirname "$tests")" && xvfb-run -a -s "-screen 0 1024x768x24 -extension MIT-SHM" \
+    (cd "$(dirname "$tests")" && timeout 600 xvfb-run -a -s "-screen 0 1024x768x24 -extension MIT-SHM" \
         mono "$runner" "$name.dll" -xml "$OLDPWD/TestResults/$name.xml") || rc=1
 done
 exit $rc

@@ -258,6 +258,8 @@ static Tag *secured(const uint16_t *pwd, const void *block, const char *mask)
     return &tags[i];
 }
 
+/* per bank (kill and access share the reserved bank): 0 unlocks, 1 locks so that writes need the
+   access password, any other value leaves it as it is */
 static int lockBanks(int kill, int access, int epc, int tid, int user, const uint16_t *pwd, const void *block,
                      const char *mask, int continuous, int returnEpc)
 {

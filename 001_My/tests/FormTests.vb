@@ -83,8 +83,10 @@ Public Class FormTests
     <InlineData(0, "Cancel", 0)>
     <InlineData(0, "Escape", 0)>
     Public Sub MessageBoxAnswers(ByVal type As Integer, ByVal action As String, ByVal expected As Integer)
+        Dim okVisible As Boolean
         Dim box As Form_MessageBox = Global.My.MyProject.Forms.Form_MessageBox
         AddHandler box.Shown, Sub() Later(box, Sub()
+                                  okVisible = box.PictureBox_Ok.Visible
                                   Select Case action
                                       Case "Ok" : Raise(box.PictureBox_Ok, "OnClick", EventArgs.Empty)
                                       Case "Cancel" : Raise(box.PictureBox_Cancel, "OnClick", EventArgs.Empty)
@@ -93,6 +95,7 @@ Public Class FormTests
                               End Sub)
 
         Assert.Equal(expected, DisplayMessageBox(type, "제목", "첫째 줄", "둘째 줄"))
+        Assert.Equal(type = 0, okVisible)
     End Sub
 
     <Fact>

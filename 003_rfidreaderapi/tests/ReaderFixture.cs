@@ -23,7 +23,7 @@ namespace rfid.reader.api.Tests
             reader.Event += (sender, e) => { lock (events) events.Add(e); };
             reader.Create();
             Assert.Equal(0, reader.Open("COM3", 115200));
-            WaitFor(4);
+            Assert.Equal("open=115200", WaitFor(4).Single().Debug);
         }
 
         public void Dispose()
