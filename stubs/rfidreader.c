@@ -125,8 +125,10 @@ static int matches(Tag *t, const Criterion *c)
 }
 
 /* the per-call block (count, pointer, criteria) or else the stored criteria, and the EPC mask */
-static int selected(Tag *t, const void *block, const char *mask)
+static int selected(Tag *t, const void *block, const uint16_t *wsMask)
 {
+    char mask[WORDS * 4 + 1];
+    narrow(wsMask, mask, sizeof mask);
     const Criterion *c = stored;
     int n = storedCount;
     if (t->killed || tagType != 0)
@@ -138,7 +140,7 @@ static int selected(Tag *t, const void *block, const char *mask)
     for (int i = 0; i < n; i++)
         if (matches(t, &c[i]) != (c[i].action == 0))
             return 0;
-    if (mask && *mask) {
+    if (*mask) {
         char hex[WORDS * 4 + 1] = "";
         for (int i = 0; i < epcWords(t); i++)
             sprintf(hex + i * 4, "%04X", t->mem[1][2 + i]);
@@ -148,7 +150,7 @@ static int selected(Tag *t, const void *block, const char *mask)
     return 1;
 }
 
-static int firstTag(const void *block, const char *mask)
+static int firstTag(const void *block, const uint16_t *mask)
 {
     for (int i = 0; i < NTAGS; i++)
         if (selected(&tags[i], block, mask))
@@ -175,20 +177,25 @@ static void pushWords(Tag *t, const uint16_t *w, int count)
 
 static int start(void) { return !isOpen ? RC_NOT_OPEN : isBusy ? RC_BUSY : RC_OK; }
 
-/* a continuous operation stays busy until RFID_STOP_OPERATION, which ends it */
-static int finish(int ok, int continuous)
+/* a continuous operation stays busy until RFID_STOP_OPERATION, which ends it; for returnEpc the
+   tag's EPC follows the end event */
+static int finishWithEpc(int ok, int continuous, Tag *epcOf)
 {
     if (continuous)
         isBusy = 1;
     else
         pushEnd(ok);
+    if (ok && epcOf)
+        pushTag(epcOf);
     pthread_mutex_unlock(&lock);
     return RC_OK;
 }
 
+static int finish(int ok, int continuous) { return finishWithEpc(ok, continuous, NULL); }
+
 #define BEGIN int rc; pthread_mutex_lock(&lock); if ((rc = start()) != RC_OK) { pthread_mutex_unlock(&lock); return rc; }
 
-static int inventory(const void *block, const char *mask, int continuous)
+static int inventory(const void *block, const uint16_t *mask, int continuous)
 {
     BEGIN
     for (int i = 0; i < NTAGS; i++)
@@ -197,7 +204,7 @@ static int inventory(const void *block, const char *mask, int continuous)
     return finish(1, continuous);
 }
 
-static int readMemory(int bank, int offset, int count, const uint16_t *pwd, const void *block, const char *mask,
+static int readMemory(int bank, int offset, int count, const uint16_t *pwd, const void *block, const uint16_t *mask,
                 int continuous, int returnEpc, int withEpc)
 {
     BEGIN
@@ -222,7 +229,7 @@ static int readMemory(int bank, int offset, int count, const uint16_t *pwd, cons
 
 /* words from hex; NULL data erases count words */
 static int writeMemory(int bank, int offset, const uint16_t *data, int count, const uint16_t *pwd, const void *block,
-                 const char *mask, int continuous, int returnEpc)
+                 const uint16_t *mask, int continuous, int returnEpc)
 {
     char hex[WORDS * 4 + 1];
     BEGIN
@@ -244,13 +251,11 @@ static int writeMemory(int bank, int offset, const uint16_t *data, int count, co
             memcpy(word, hex + 4 * w, 4);
         t->mem[bank][offset + w] = (uint16_t)strtoul(word, NULL, 16);
     }
-    rc = finish(1, continuous);
-    if (returnEpc) { pthread_mutex_lock(&lock); pushTag(t); pthread_mutex_unlock(&lock); }
-    return rc;
+    return finishWithEpc(1, continuous, returnEpc ? t : NULL);
 }
 
 /* an operation that needs the tag's access password: the first selected tag, or NULL on failure */
-static Tag *secured(const uint16_t *pwd, const void *block, const char *mask)
+static Tag *secured(const uint16_t *pwd, const void *block, const uint16_t *mask)
 {
     int i = firstTag(block, mask);
     if (i < 0 || password(pwd) != accessPwd(&tags[i]))
@@ -261,7 +266,7 @@ static Tag *secured(const uint16_t *pwd, const void *block, const char *mask)
 /* per bank (kill and access share the reserved bank): 0 unlocks, 1 locks so that writes need the
    access password, any other value leaves it as it is */
 static int lockBanks(int kill, int access, int epc, int tid, int user, const uint16_t *pwd, const void *block,
-                     const char *mask, int continuous, int returnEpc)
+                     const uint16_t *mask, int continuous, int returnEpc)
 {
     BEGIN
     Tag *t = secured(pwd, block, mask);
@@ -271,12 +276,10 @@ static int lockBanks(int kill, int access, int epc, int tid, int user, const uin
             if (v[b] == 0 || v[b] == 1)
                 t->locked[b] = v[b];
     }
-    rc = finish(t != NULL, continuous);
-    if (t && returnEpc) { pthread_mutex_lock(&lock); pushTag(t); pthread_mutex_unlock(&lock); }
-    return rc;
+    return finishWithEpc(t != NULL, continuous, returnEpc ? t : NULL);
 }
 
-static int killTag(const uint16_t *killPassword, const uint16_t *pwd, const void *block, const char *mask,
+static int killTag(const uint16_t *killPassword, const uint16_t *pwd, const void *block, const uint16_t *mask,
                    int continuous, int returnEpc)
 {
     BEGIN
@@ -285,9 +288,7 @@ static int killTag(const uint16_t *killPassword, const uint16_t *pwd, const void
         (!given(pwd) || password(pwd) == accessPwd(&tags[i]))) {
         tags[i].killed = ok = 1;
     }
-    rc = finish(ok, continuous);
-    if (ok && returnEpc) { pthread_mutex_lock(&lock); pushTag(&tags[i]); pthread_mutex_unlock(&lock); }
-    return rc;
+    return finishWithEpc(ok, continuous, ok && returnEpc ? &tags[i] : NULL);
 }
 
 EXPORT void RFID_CREATE(void)
@@ -470,9 +471,7 @@ EXPORT int RFID_INVENTORY_EX(const void *block, int continuous, int synchronous,
 
 EXPORT int RFID_INVENTORY_W(const uint16_t *szMask)
 {
-    char mask[WORDS * 4 + 1];
-    narrow(szMask, mask, sizeof mask);
-    return inventory(NULL, mask, 1);
+    return inventory(NULL, szMask, 1);
 }
 
 EXPORT int RFID_READ_EX(int bank, int offset, int count, const uint16_t *pwd, const void *block, int continuous,
@@ -489,16 +488,12 @@ EXPORT int RFID_REEPC_READ_EX(int bank, int offset, int count, const uint16_t *p
 
 EXPORT int RFID_READ_W(int bank, int location, int length, const uint16_t *szMask)
 {
-    char mask[WORDS * 4 + 1];
-    narrow(szMask, mask, sizeof mask);
-    return readMemory(bank, location, length, NULL, NULL, mask, 0, 0, 0);
+    return readMemory(bank, location, length, NULL, NULL, szMask, 0, 0, 0);
 }
 
 EXPORT int RFID_INVENTORY_N_READ_W(int bank, int location, int length, const uint16_t *szMask)
 {
-    char mask[WORDS * 4 + 1];
-    narrow(szMask, mask, sizeof mask);
-    return readMemory(bank, location, length, NULL, NULL, mask, 0, 0, 1);
+    return readMemory(bank, location, length, NULL, NULL, szMask, 0, 0, 1);
 }
 
 EXPORT int RFID_WRITE_EX(int bank, int offset, const uint16_t *data, const uint16_t *pwd, const void *block,
@@ -539,9 +534,7 @@ EXPORT int RFID_BURST_ERASE_EX(int bank, int offset, int count, const uint16_t *
 
 EXPORT int RFID_WRITE_W(int bank, int location, const uint16_t *szData, const uint16_t *szMask)
 {
-    char mask[WORDS * 4 + 1];
-    narrow(szMask, mask, sizeof mask);
-    return writeMemory(bank, location, szData, 0, NULL, NULL, mask, 0, 0);
+    return writeMemory(bank, location, szData, 0, NULL, NULL, szMask, 0, 0);
 }
 
 EXPORT int RFID_LOCK_EX(int kill, int access, int epc, int tid, int user, const uint16_t *pwd, const void *block,
@@ -558,9 +551,7 @@ EXPORT int RFID_REEPC_LOCK_EX(int kill, int access, int epc, int tid, int user, 
 
 EXPORT int RFID_LOCK_W(int kill, int access, int epc, int tid, int user, const uint16_t *szMask)
 {
-    char mask[WORDS * 4 + 1];
-    narrow(szMask, mask, sizeof mask);
-    return lockBanks(kill, access, epc, tid, user, NULL, NULL, mask, 0, 0);
+    return lockBanks(kill, access, epc, tid, user, NULL, NULL, szMask, 0, 0);
 }
 
 EXPORT int RFID_KILL_EX(const uint16_t *wsKillPassword, const uint16_t *pwd, const void *block, int continuous,
@@ -577,9 +568,7 @@ EXPORT int RFID_REEPC_KILL_EX(const uint16_t *wsKillPassword, const uint16_t *pw
 
 EXPORT int RFID_KILL_W(const uint16_t *szKillPassword, const uint16_t *szMask)
 {
-    char mask[WORDS * 4 + 1];
-    narrow(szMask, mask, sizeof mask);
-    return killTag(szKillPassword, NULL, NULL, mask, 0, 0);
+    return killTag(szKillPassword, NULL, NULL, szMask, 0, 0);
 }
 
 /* block permalock bits: one word of lock bits per block pointer */
