@@ -3,7 +3,8 @@
  * here. Built as a shared library under that same file name beside the managed assembly, it
  * exports the RFID_* functions that Native declares. It is plain: a field of a few Gen2 tags held
  * in memory (reserved bank with the kill and access passwords, EPC, TID, user), answered at once
- * through the event queue; no radio or timing is modelled.
+ * through the event queue; no radio or timing is modelled. An operation started synchronously
+ * first drops the events still queued from earlier ones, so that its wait reads only its own.
  */
 #include <stdint.h>
 #include <stdio.h>
@@ -193,9 +194,11 @@ static int finishWithEpc(int ok, int continuous, Tag *epcOf)
 
 static int finish(int ok, int continuous) { return finishWithEpc(ok, continuous, NULL); }
 
-#define BEGIN int rc; pthread_mutex_lock(&lock); if ((rc = start()) != RC_OK) { pthread_mutex_unlock(&lock); return rc; }
+/* starts an operation; one that the caller waits for (synchronous) drops the events still queued */
+#define BEGIN int rc; pthread_mutex_lock(&lock); if ((rc = start()) != RC_OK) { pthread_mutex_unlock(&lock); return rc; } \
+    if (synchronous) queueCount = 0;
 
-static int inventory(const void *block, const uint16_t *mask, int continuous)
+static int inventory(const void *block, const uint16_t *mask, int continuous, int synchronous)
 {
     BEGIN
     for (int i = 0; i < NTAGS; i++)
@@ -205,7 +208,7 @@ static int inventory(const void *block, const uint16_t *mask, int continuous)
 }
 
 static int readMemory(int bank, int offset, int count, const uint16_t *pwd, const void *block, const uint16_t *mask,
-                int continuous, int returnEpc, int withEpc)
+                int continuous, int synchronous, int returnEpc, int withEpc)
 {
     BEGIN
     if (bank < 0 || bank > 3 || offset < 0 || count < 0 || offset + count > bankWords[bank])
@@ -229,7 +232,7 @@ static int readMemory(int bank, int offset, int count, const uint16_t *pwd, cons
 
 /* words from hex; NULL data erases count words */
 static int writeMemory(int bank, int offset, const uint16_t *data, int count, const uint16_t *pwd, const void *block,
-                 const uint16_t *mask, int continuous, int returnEpc)
+                 const uint16_t *mask, int continuous, int synchronous, int returnEpc)
 {
     char hex[WORDS * 4 + 1];
     BEGIN
@@ -266,7 +269,7 @@ static Tag *secured(const uint16_t *pwd, const void *block, const uint16_t *mask
 /* per bank (kill and access share the reserved bank): 0 unlocks, 1 locks so that writes need the
    access password, any other value leaves it as it is */
 static int lockBanks(int kill, int access, int epc, int tid, int user, const uint16_t *pwd, const void *block,
-                     const uint16_t *mask, int continuous, int returnEpc)
+                     const uint16_t *mask, int continuous, int synchronous, int returnEpc)
 {
     BEGIN
     Tag *t = secured(pwd, block, mask);
@@ -280,7 +283,7 @@ static int lockBanks(int kill, int access, int epc, int tid, int user, const uin
 }
 
 static int killTag(const uint16_t *killPassword, const uint16_t *pwd, const void *block, const uint16_t *mask,
-                   int continuous, int returnEpc)
+                   int continuous, int synchronous, int returnEpc)
 {
     BEGIN
     int i = firstTag(block, mask), ok = 0;
@@ -466,109 +469,109 @@ EXPORT int RFID_CRITERIA_EX(const void *block)
 
 EXPORT int RFID_INVENTORY_EX(const void *block, int continuous, int synchronous, void *reserved)
 {
-    return inventory(block, NULL, continuous);
+    return inventory(block, NULL, continuous, synchronous);
 }
 
 EXPORT int RFID_INVENTORY_W(const uint16_t *szMask)
 {
-    return inventory(NULL, szMask, 1);
+    return inventory(NULL, szMask, 1, 0);
 }
 
 EXPORT int RFID_READ_EX(int bank, int offset, int count, const uint16_t *pwd, const void *block, int continuous,
                         int synchronous, void *reserved)
 {
-    return readMemory(bank, offset, count, pwd, block, NULL, continuous, 0, 0);
+    return readMemory(bank, offset, count, pwd, block, NULL, continuous, synchronous, 0, 0);
 }
 
 EXPORT int RFID_REEPC_READ_EX(int bank, int offset, int count, const uint16_t *pwd, const void *block,
                               int continuous, int synchronous, void *reserved, int returnEpc)
 {
-    return readMemory(bank, offset, count, pwd, block, NULL, continuous, returnEpc == 1, 0);
+    return readMemory(bank, offset, count, pwd, block, NULL, continuous, synchronous, returnEpc == 1, 0);
 }
 
 EXPORT int RFID_READ_W(int bank, int location, int length, const uint16_t *szMask)
 {
-    return readMemory(bank, location, length, NULL, NULL, szMask, 0, 0, 0);
+    return readMemory(bank, location, length, NULL, NULL, szMask, 0, 0, 0, 0);
 }
 
 EXPORT int RFID_INVENTORY_N_READ_W(int bank, int location, int length, const uint16_t *szMask)
 {
-    return readMemory(bank, location, length, NULL, NULL, szMask, 0, 0, 1);
+    return readMemory(bank, location, length, NULL, NULL, szMask, 0, 0, 0, 1);
 }
 
 EXPORT int RFID_WRITE_EX(int bank, int offset, const uint16_t *data, const uint16_t *pwd, const void *block,
                          int continuous, int synchronous)
 {
-    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, 0);
+    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_REEPC_WRITE_EX(int bank, int offset, const uint16_t *data, const uint16_t *pwd, const void *block,
                                int continuous, int synchronous, int returnEpc)
 {
-    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, returnEpc == 1);
+    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, synchronous, returnEpc == 1);
 }
 
 EXPORT int RFID_BLOCK_WRITE_EX(int bank, int offset, const uint16_t *data, const uint16_t *pwd, const void *block,
                                int continuous, int synchronous)
 {
-    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, 0);
+    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_BURST_WRITE_EX(int bank, int offset, const uint16_t *data, const uint16_t *pwd, const void *block,
                                int continuous, int synchronous)
 {
-    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, 0);
+    return writeMemory(bank, offset, data, 0, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_BLOCK_ERASE_EX(int bank, int offset, int count, const uint16_t *pwd, const void *block,
                                int continuous, int synchronous)
 {
-    return writeMemory(bank, offset, NULL, count, pwd, block, NULL, continuous, 0);
+    return writeMemory(bank, offset, NULL, count, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_BURST_ERASE_EX(int bank, int offset, int count, const uint16_t *pwd, const void *block,
                                int continuous, int synchronous)
 {
-    return writeMemory(bank, offset, NULL, count, pwd, block, NULL, continuous, 0);
+    return writeMemory(bank, offset, NULL, count, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_WRITE_W(int bank, int location, const uint16_t *szData, const uint16_t *szMask)
 {
-    return writeMemory(bank, location, szData, 0, NULL, NULL, szMask, 0, 0);
+    return writeMemory(bank, location, szData, 0, NULL, NULL, szMask, 0, 0, 0);
 }
 
 EXPORT int RFID_LOCK_EX(int kill, int access, int epc, int tid, int user, const uint16_t *pwd, const void *block,
                         int continuous, int synchronous)
 {
-    return lockBanks(kill, access, epc, tid, user, pwd, block, NULL, continuous, 0);
+    return lockBanks(kill, access, epc, tid, user, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_REEPC_LOCK_EX(int kill, int access, int epc, int tid, int user, const uint16_t *pwd,
                               const void *block, int continuous, int synchronous, int returnEpc)
 {
-    return lockBanks(kill, access, epc, tid, user, pwd, block, NULL, continuous, returnEpc == 1);
+    return lockBanks(kill, access, epc, tid, user, pwd, block, NULL, continuous, synchronous, returnEpc == 1);
 }
 
 EXPORT int RFID_LOCK_W(int kill, int access, int epc, int tid, int user, const uint16_t *szMask)
 {
-    return lockBanks(kill, access, epc, tid, user, NULL, NULL, szMask, 0, 0);
+    return lockBanks(kill, access, epc, tid, user, NULL, NULL, szMask, 0, 0, 0);
 }
 
 EXPORT int RFID_KILL_EX(const uint16_t *wsKillPassword, const uint16_t *pwd, const void *block, int continuous,
                         int synchronous)
 {
-    return killTag(wsKillPassword, pwd, block, NULL, continuous, 0);
+    return killTag(wsKillPassword, pwd, block, NULL, continuous, synchronous, 0);
 }
 
 EXPORT int RFID_REEPC_KILL_EX(const uint16_t *wsKillPassword, const uint16_t *pwd, const void *block,
                               int continuous, int synchronous, int returnEpc)
 {
-    return killTag(wsKillPassword, pwd, block, NULL, continuous, returnEpc == 1);
+    return killTag(wsKillPassword, pwd, block, NULL, continuous, synchronous, returnEpc == 1);
 }
 
 EXPORT int RFID_KILL_W(const uint16_t *szKillPassword, const uint16_t *szMask)
 {
-    return killTag(szKillPassword, NULL, NULL, szMask, 0, 0);
+    return killTag(szKillPassword, NULL, NULL, szMask, 0, 0, 0);
 }
 
 /* block permalock bits: one word of lock bits per block pointer */
@@ -654,7 +657,7 @@ EXPORT int RFID_CHANGE_WORDLOCK_EX(int bank, int offset, uint32_t MaskAction, co
 }
 
 static int areaLock(int AreaGroupPtr, const uint16_t *wsAreaGroupPassword, const uint16_t *pwd, const void *block,
-                    int continuous)
+                    int continuous, int synchronous)
 {
     BEGIN
     Tag *t = secured(pwd, block, NULL);
@@ -666,19 +669,19 @@ static int areaLock(int AreaGroupPtr, const uint16_t *wsAreaGroupPassword, const
 EXPORT int RFID_AREA_READLOCK_EX(int AreaGroupPtr, uint32_t MaskAction, const uint16_t *wsAreaGroupPassword,
                                  const uint16_t *pwd, const void *block, int continuous, int synchronous)
 {
-    return areaLock(AreaGroupPtr, wsAreaGroupPassword, pwd, block, continuous);
+    return areaLock(AreaGroupPtr, wsAreaGroupPassword, pwd, block, continuous, synchronous);
 }
 
 EXPORT int RFID_AREA_WRITELOCK_EX(int AreaGroupPtr, uint32_t MaskAction, const uint16_t *wsAreaGroupPassword,
                                   const uint16_t *pwd, const void *block, int continuous, int synchronous)
 {
-    return areaLock(AreaGroupPtr, wsAreaGroupPassword, pwd, block, continuous);
+    return areaLock(AreaGroupPtr, wsAreaGroupPassword, pwd, block, continuous, synchronous);
 }
 
 EXPORT int RFID_AREA_WRITELOCK_WOPWD_EX(int AreaGroupPtr, uint32_t Action, const uint16_t *pwd, const void *block,
                                         int continuous, int synchronous)
 {
-    return areaLock(AreaGroupPtr, NULL, pwd, block, continuous);
+    return areaLock(AreaGroupPtr, NULL, pwd, block, continuous, synchronous);
 }
 
 EXPORT int RFID_CARRIERWAVE_W(void) { return isOpen ? RC_OK : RC_NOT_OPEN; }

@@ -10,19 +10,18 @@ namespace rfid.reader.api.Tests
         [Fact]
         public void ReadsReturnTheBanksWords()
         {
+            Assert.Equal(0, reader.InventoryNRead(MemoryType.TID, 3, 1, "E20000000000000000000003"));
+            Assert.Equal("E20000000000000000000003", Hex(WaitFor(5).Single().pBuffer));
+            Assert.Equal(0, reader.InventoryNRead(MemoryType.TID, 3, 1, ""));
+            Assert.Equal(new[] { "0001", "0002", "0003" }, WaitFor(6, 3).Select(e => Hex(e.pBuffer)));
+
             Assert.Equal("E200341200000001", Read(MemoryType.TID, 0, 4));
             foreach (int returnEpc in new[] { 1, 0 })
             {
                 string data = null;
                 Assert.Equal(0, reader.ReEpcReadMemoryEx((int)MemoryType.RESERVED, 0, 4, null, Pick(2), 0, 1, ref data, returnEpc));
                 Assert.Equal("AAAA555512345678", data);
-                WaitFor(20);
             }
-
-            Assert.Equal(0, reader.InventoryNRead(MemoryType.TID, 3, 1, "E20000000000000000000003"));
-            Assert.Equal("E20000000000000000000003", Hex(WaitFor(5).Single().pBuffer));
-            Assert.Equal(0, reader.InventoryNRead(MemoryType.TID, 3, 1, ""));
-            Assert.Equal(new[] { "0001", "0002", "0003" }, WaitFor(6, 3).Select(e => Hex(e.pBuffer)));
         }
 
         public delegate int Write(Reader reader, string data, SelectCriteria criteria);
@@ -95,11 +94,9 @@ namespace rfid.reader.api.Tests
             Assert.Equal(0, reader.BlockPermaLockEx(3, 1, 1, 0xC000, "12345678", Pick(2), 0, 1));
             Assert.Equal(0, reader.ReadBlockPermaLockEx(3, 0, 2, "12345678", Pick(2), 0, 1, ref data));
             Assert.Equal("0000C000", data);
-            WaitFor(20);
             Assert.Equal(0, reader.ChgBlockLock(2, 0xFF00A5FF, "0", "12345678", Pick(2), 0, 1));
             Assert.Equal(0, reader.ReadBlockLock(2, "12345678", Pick(2), 0, 1, ref data));
             Assert.Equal("A500", data);
-            WaitFor(20);
         }
 
         public delegate int Guarded(Reader reader, string accessPassword);

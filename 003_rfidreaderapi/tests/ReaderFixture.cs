@@ -64,13 +64,10 @@ namespace rfid.reader.api.Tests
             return BitConverter.ToString(data, 0, data.Length - 4).Replace("-", "");
         }
 
-        /// <summary>A synchronous read; the end event that follows its data comes through Event.</summary>
         protected string Read(MemoryType bank, int offset, int count, string password = null, SelectCriteria criteria = null)
         {
             string data = null;
             Assert.Equal(0, reader.ReadMemoryEx((int)bank, offset, count, password, criteria, 0, 1, ref data));
-            if (data != null)
-                WaitFor(20);
             return data;
         }
 
@@ -78,8 +75,6 @@ namespace rfid.reader.api.Tests
         {
             string epc = null;
             Assert.Equal(0, reader.InventoryEx(criteria, 0, 1, ref epc));
-            if (epc != null)
-                WaitFor(20);
             return epc;
         }
     }

@@ -99,6 +99,21 @@ namespace rfid.reader.api.Tests
         }
 
         [Fact]
+        public void SynchronousCallsBackToBackEachGetTheirOwnAnswer()
+        {
+            string tid = null, epc = null;
+            Assert.Equal(0, reader.ReadMemoryEx((int)MemoryType.TID, 0, 4, null, null, 0, 1, ref tid));
+            Assert.Equal("E200341200000001", tid);
+            Assert.Equal(1, reader.LockMemoryEx(0, 0, 0, 0, 1, "12345678", null, 0, 1));
+            Assert.Equal(0, reader.WriteMemoryEx((int)MemoryType.USER, 0, "ABCD", null, null, 0, 1));
+            Assert.Equal(0, reader.InventoryEx(null, 0, 1, ref epc));
+            Assert.Equal(Tag1, epc);
+            tid = null;
+            Assert.Equal(0, reader.ReadMemoryEx((int)MemoryType.TID, 0, 4, null, null, 0, 1, ref tid));
+            Assert.Equal("E200341200000001", tid);
+        }
+
+        [Fact]
         public void CriteriaChooseTheTags()
         {
             Assert.Equal("E20000000000000000000002", Inventory(Pick(1, 1)));
