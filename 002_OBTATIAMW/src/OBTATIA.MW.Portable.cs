@@ -113,24 +113,30 @@ namespace OBTATIA.MW
         /// <summary>
         /// The size is the text between the first 11 characters and the last 7. After it is
         /// replaced by its 2-digit index the code is 20 characters long. The result is 20 data hex
-        /// digits followed by 10 hex digits of code set.
+        /// digits followed by 10 hex digits of code set. A size that is not in the size table throws
+        /// ArgumentException.
         /// </summary>
         public static string getEncodeData(string sku)
         {
             string codeSet = "";
             string sizeNumber = "";
-            sizeNumber = sizeTable.IndexOf(sku.Substring(0, sku.Length - 7).Substring(11)).ToString().PadLeft(2, '0');
+            int sizeIndex = sizeTable.IndexOf(sku.Substring(0, sku.Length - 7).Substring(11));
+            if (sizeIndex < 0)
+            {
+                throw new ArgumentException("The size is not in the size table.", "sku");
+            }
+            sizeNumber = sizeIndex.ToString().PadLeft(2, '0');
             sku = sku.Substring(0, 11) + sizeNumber + sku.Substring(sku.Length - 7);
             for (int i = 0; i < sku.Length; i++)
             {
                 // Ordinal comparison sorts digits before "A" and letters A–M before "N". This
                 // matches how the tables are split.
-                if (sku.Substring(i, 1).CompareTo("A") < 0)
+                if (string.CompareOrdinal(sku.Substring(i, 1), "A") < 0)
                 {
                     codeSet += "1";
                     continue;
                 }
-                else if (sku.Substring(i, 1).CompareTo("N") < 0)
+                else if (string.CompareOrdinal(sku.Substring(i, 1), "N") < 0)
                 {
                     codeSet += "2";
                     continue;
@@ -234,8 +240,12 @@ namespace OBTATIA.MW
         public static bool isSkuValid(string sku)
         {
             // The size is 1 to 4 characters, so a valid code is 19 to 22 characters long, with 11
-            // characters before the size and 7 after it.
-            if (sku.Length < 18 || sku.Length > 22)
+            // characters before the size and 7 after it. The size must be in the size table.
+            if (sku.Length < 19 || sku.Length > 22)
+            {
+                return false;
+            }
+            if (!sizeTable.Contains(sku.Substring(11, sku.Length - 18)))
             {
                 return false;
             }

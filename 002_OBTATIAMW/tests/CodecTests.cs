@@ -24,6 +24,8 @@ namespace OBTATIA.MW.Tests
         [Theory]
         [InlineData("CAB123XYZBKM1234567", true)]
         [InlineData("CAB123XYZ1234567", false)]
+        [InlineData("CAB123XYZBK1234567", false)]
+        [InlineData("CAB123XYZBKXL1234567", false)]
         [InlineData("CAB123XYZBKFREE12345678", false)]
         [InlineData("CAB123XYZbKM1234567", false)]
         [InlineData("AAB123XYZBKM1234567", false)]
@@ -31,6 +33,12 @@ namespace OBTATIA.MW.Tests
         public void SkuRules(string sku, bool valid)
         {
             Assert.Equal(valid, Codec.isSkuValid(sku));
+        }
+
+        [Fact]
+        public void SizeOutsideTheTableIsNotEncoded()
+        {
+            Assert.Throws<System.ArgumentException>(() => Codec.getEncodeData("CAB123XYZBKXL1234567"));
         }
 
         [Theory]
