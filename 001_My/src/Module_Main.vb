@@ -78,6 +78,7 @@ Module Module_Process
                 ' An absent value gives Nothing, which compares equal to "", so a later restore is
                 ' skipped.
                 WallPaperFileName = RegistryKey.GetValue("Wallpaper")
+                RegistryKey.Close()
                 SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, "", SPIF_UPDATEINIFILE)
             End If
         End Sub
@@ -163,11 +164,13 @@ Module Module_Registry
     ''' </summary>
     Public Function ReadRegKey(ByVal KeyString As String, ByVal KeyName As String, ByVal DefaultValue As Object) As Object
         Try
-            ReadRegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(KeyString).GetValue(KeyName)
-            If (ReadRegKey Is Nothing) = True Then
-                Microsoft.Win32.Registry.CurrentUser.CreateSubKey(KeyString).SetValue(KeyName, DefaultValue)
-                ReadRegKey = DefaultValue
-            End If
+            Using SubKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(KeyString)
+                ReadRegKey = SubKey.GetValue(KeyName)
+                If (ReadRegKey Is Nothing) = True Then
+                    SubKey.SetValue(KeyName, DefaultValue)
+                    ReadRegKey = DefaultValue
+                End If
+            End Using
             Microsoft.Win32.Registry.CurrentUser.Close()
         Catch
             ReadRegKey = ""
@@ -176,7 +179,9 @@ Module Module_Registry
 
     Public Function WriteRegKey(ByVal KeyString As String, ByVal KeyName As String, ByVal KeyValue As Object) As Boolean
         Try
-            Microsoft.Win32.Registry.CurrentUser.CreateSubKey(KeyString).SetValue(KeyName, KeyValue)
+            Using SubKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(KeyString)
+                SubKey.SetValue(KeyName, KeyValue)
+            End Using
             Microsoft.Win32.Registry.CurrentUser.Close()
             WriteRegKey = True
         Catch
@@ -187,7 +192,9 @@ Module Module_Registry
     Public Function DeleteRegKey(ByVal KeyString As String, ByVal KeyName As String) As Boolean
         Try
             ' A missing key or value throws here, and the function then returns False.
-            Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KeyString, True).DeleteValue(KeyName)
+            Using SubKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KeyString, True)
+                SubKey.DeleteValue(KeyName)
+            End Using
             Microsoft.Win32.Registry.CurrentUser.Close()
             DeleteRegKey = True
         Catch
