@@ -24,8 +24,8 @@ namespace rfid.reader.api
         static private IntPtr hModule;
 
         /// <summary>
-        /// Set only while a synchronous call waits on events. The dispatcher skips polling while it
-        /// is true.
+        /// Set only while a synchronous call waits on events, and set under pollLock. The
+        /// dispatcher skips polling while it is true.
         /// </summary>
         private bool bSynchronousOperationIsRunning;
         private bool bMultiPort;
@@ -99,9 +99,9 @@ namespace rfid.reader.api
 
         /// <summary>
         /// Polls the native event queue about every millisecond and raises Event on this thread,
-        /// not the UI thread. While a synchronous operation runs it stops polling, so that
-        /// IfSynchronousThenWait alone consumes the events. It exits once bContinueEventDispatcher
-        /// is cleared.
+        /// not the UI thread. Each poll runs under pollLock and only while no synchronous operation
+        /// runs, so that IfSynchronousThenWait alone consumes that operation's events; Event is
+        /// raised outside the lock. It exits once bContinueEventDispatcher is cleared.
         /// </summary>
         private void EventDispatcher()
         {
@@ -109,57 +109,61 @@ namespace rfid.reader.api
             while (bContinueEventDispatcher == true)
             {
                 System.Threading.Thread.Sleep(sleepms);
-                if (bSynchronousOperationIsRunning == false)
+                ReaderEventArgs args = null;
+                lock (pollLock)
                 {
-                    IntPtr lpEvent = Native.RFID_GET_EVENT(0);
-                    // The first fetch copies 84 bytes: a 16-byte header (type, size, value,
-                    // timestamp, four bytes each) plus up to 68 payload bytes.
-                    Marshal.Copy(lpEvent, nBuffer, 0, 4 * 21);
-                    // The type sits in bytes 0..3. A value of zero or less means no event is
-                    // queued.
-                    int nEvent = integer4(nBuffer, 3);
-                    if (nEvent > 0)
+                    if (bSynchronousOperationIsRunning == false && bContinueEventDispatcher == true)
                     {
-                        int nSize = integer4(nBuffer, 7);
-                        int nValue = integer4(nBuffer, 11);
-                        int nTimeStamp = integer4(nBuffer, 15);
-                        ReaderEventArgs args = new ReaderEventArgs();
-                        args.Type = nEvent;
-                        args.Time = nTimeStamp;
+                        IntPtr lpEvent = Native.RFID_GET_EVENT(0);
+                        // The first fetch copies 84 bytes: a 16-byte header (type, size, value,
+                        // timestamp, four bytes each) plus up to 68 payload bytes.
+                        Marshal.Copy(lpEvent, nBuffer, 0, 4 * 21);
+                        // The type sits in bytes 0..3. A value of zero or less means no event is
+                        // queued.
+                        int nEvent = integer4(nBuffer, 3);
+                        if (nEvent > 0)
+                        {
+                            int nSize = integer4(nBuffer, 7);
+                            int nValue = integer4(nBuffer, 11);
+                            int nTimeStamp = integer4(nBuffer, 15);
+                            args = new ReaderEventArgs();
+                            args.Type = nEvent;
+                            args.Time = nTimeStamp;
 
-                        if (nEvent == 4)
-                        {
-                            // For type 4 the payload is nSize ASCII characters, reported as
-                            // "name=value".
-                            args.Debug = String.Format("{0}={1}", Encoding.ASCII.GetString(nBuffer, 16, nSize), nValue);
-                        }
-                        else if (nEvent == 5 || nEvent == 6 || nEvent == 20)
-                        {
-                            // Payloads over 68 bytes did not fit the first 84-byte copy, so the
-                            // whole event (16 + nSize bytes) is fetched again through
-                            // RFID_GET_EVENT(1). nBuffer holds 640 bytes, so nSize must stay at or
-                            // below 624.
-                            if (nSize > 68)
+                            if (nEvent == 4)
                             {
-                                lpEvent = Native.RFID_GET_EVENT(1);
-                                Marshal.Copy(lpEvent, nBuffer, 0, 16 + nSize);
+                                // For type 4 the payload is nSize ASCII characters, reported as
+                                // "name=value".
+                                args.Debug = String.Format("{0}={1}", Encoding.ASCII.GetString(nBuffer, 16, nSize), nValue);
                             }
-                            args.pBuffer = new byte[nSize];
-                            System.Array.Copy(nBuffer, 16, args.pBuffer, 0, nSize);
+                            else if (nEvent == 5 || nEvent == 6 || nEvent == 20)
+                            {
+                                // Payloads over 68 bytes did not fit the first 84-byte copy, so the
+                                // whole event (16 + nSize bytes) is fetched again through
+                                // RFID_GET_EVENT(1). nBuffer holds 640 bytes, so nSize must stay at or
+                                // below 624.
+                                if (nSize > 68)
+                                {
+                                    lpEvent = Native.RFID_GET_EVENT(1);
+                                    Marshal.Copy(lpEvent, nBuffer, 0, 16 + nSize);
+                                }
+                                args.pBuffer = new byte[nSize];
+                                System.Array.Copy(nBuffer, 16, args.pBuffer, 0, nSize);
+                            }
                         }
-                        // The handler is copied to a local first, so that a listener unsubscribing
-                        // between the null check and the call cannot cause a null invocation.
-                        ReaderEventHandler handler = Event;
-                        if (handler != null)
-                            handler(this, args);
                     }
                 }
+                // The handler is copied to a local first, so that a listener unsubscribing
+                // between the null check and the call cannot cause a null invocation.
+                ReaderEventHandler handler = Event;
+                if (args != null && handler != null)
+                    handler(this, args);
             }
         }
         
         /// <summary>
-        /// Copies a native NUL-terminated ASCII string through the shared nBuffer, so it must be
-        /// shorter than 640 bytes. This shares nBuffer with the event decoding.
+        /// Copies a native NUL-terminated ASCII string through a buffer of its own, so that the
+        /// event decoding in nBuffer is left alone.
         /// </summary>
         private unsafe String MakeString(IntPtr szNullTerminated)
         {
@@ -169,8 +173,9 @@ namespace rfid.reader.api
             int i = 0;
             while (p[i++] != 0)
                 len++;
-            Marshal.Copy(szNullTerminated, nBuffer, 0, len);
-            return Encoding.ASCII.GetString(nBuffer, 0, len);
+            byte[] bytes = new byte[len];
+            Marshal.Copy(szNullTerminated, bytes, 0, len);
+            return Encoding.ASCII.GetString(bytes, 0, len);
         }
 
 
@@ -234,8 +239,8 @@ namespace rfid.reader.api
         }
         
         /// <summary>
-        /// The dispatcher thread starts only when the native open returns 0. The multi-port state
-        /// is queried either way.
+        /// The dispatcher thread starts only when the native open returns 0, as a background thread
+        /// that does not keep the process alive. The multi-port state is queried either way.
         /// </summary>
         public int Open(String szAddr, int nPortOrBaud)
         {
@@ -247,6 +252,7 @@ namespace rfid.reader.api
                 System.Threading.Thread EventDispatcherThread = new System.Threading.Thread(
                                             new System.Threading.ThreadStart(this.EventDispatcher)
                                             );
+                EventDispatcherThread.IsBackground = true;
                 EventDispatcherThread.Start();
             }
             return nRet;
@@ -254,7 +260,8 @@ namespace rfid.reader.api
 
         /// <summary>
         /// Clears the loop flag and sleeps 9 ms, giving the dispatcher, which sleeps 1 ms per loop,
-        /// time to leave before the native close runs.
+        /// time to leave. The native close runs under pollLock, so never during a poll, and the
+        /// dispatcher polls no more once the flag is clear.
         /// </summary>
         public int Close()
         {
@@ -263,7 +270,10 @@ namespace rfid.reader.api
                 bContinueEventDispatcher = false;
                 System.Threading.Thread.Sleep(9);
             }
-            return Native.RFID_CLOSE();
+            lock (pollLock)
+            {
+                return Native.RFID_CLOSE();
+            }
         }
 
         public String GetSetting(String szType)
@@ -424,7 +434,8 @@ namespace rfid.reader.api
         private void IfSynchronousThenPrepare(int synchronous)
         {
             if (synchronous > 0)
-                bSynchronousOperationIsRunning = true;
+                lock (pollLock)
+                    bSynchronousOperationIsRunning = true;
         }
 
         private void IfSynchronousThenClose(int synchronous)
@@ -526,9 +537,14 @@ namespace rfid.reader.api
         /// Starts true, so Close clears it even if Open never started a dispatcher.
         /// </summary>
         private bool bContinueEventDispatcher = true;
+        /// <summary>
+        /// Held by the dispatcher for each poll, so that a synchronous operation's start and the
+        /// native close wait for a poll under way.
+        /// </summary>
+        private readonly object pollLock = new object();
         StringBuilder builder = new StringBuilder(1024);
         /// <summary>
-        /// 640 bytes, shared by event decoding and MakeString.
+        /// 640 bytes, for event decoding.
         /// </summary>
         private byte[] nBuffer = new byte[4 * 160];
         OpsParms X = new OpsParms();
@@ -542,7 +558,7 @@ namespace rfid.reader.api
         {
             bool bOk = true;
             // A count larger than the array is rejected before allocating. lpBufPtr is then left
-            // unchanged, and the native call receives IntPtr.Zero.
+            // unchanged, and TagProtocolOps runs no operation.
             if (((long)pCriteria.countCriteria) > pCriteria.pCriteria.Length)
                 return false;
 
@@ -574,17 +590,17 @@ namespace rfid.reader.api
         /// Runs one tag operation. When several flags are set, only the first match in this chain
         /// runs. Parameters come from the shared field X, which the public wrappers fill just
         /// before calling. A second operation started on another thread before this one returns
-        /// overwrites them.
+        /// overwrites them. Criteria that cannot be marshalled run no operation and return -1.
         /// </summary>
         private int TagProtocolOps(OperationType type, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, ref String szSyncData)
         {
             IntPtr bufferPointer = IntPtr.Zero;
-            if (pCriteria != null)
-                MarshalSelectCriteria(ref bufferPointer, pCriteria);
+            if (pCriteria != null && !MarshalSelectCriteria(ref bufferPointer, pCriteria))
+                return -1;
 
-            // The flag is set before the native call, so the dispatcher stops polling before the
-            // operation's first event can be queued.
+            // The flag is set under pollLock before the native call, so a poll under way ends and
+            // the dispatcher stops polling before the operation's first event can be queued.
             IfSynchronousThenPrepare(synchronous);
 
             int rc = 0;

@@ -58,6 +58,10 @@ namespace rfid.reader.api.Tests
         [Fact]
         public void LockedBankNeedsTheAccessPassword()
         {
+            SelectCriteria overCount = Pick(3);
+            overCount.countCriteria = 2;
+            Assert.Equal(-1, reader.LockMemoryEx(0, 0, 0, 0, 1, "00000000", overCount, 0, 1));
+            Assert.Equal(0, reader.WriteMemoryEx(3, 0, "1234", null, Pick(1), 0, 1));
             Assert.Equal(1, reader.LockMemoryEx(0, 0, 0, 0, 1, "00000000", Pick(2), 0, 1));
             Assert.Equal(0, reader.LockMemoryEx(0, 0, 0, 0, 1, "12345678", Pick(2), 0, 1));
             Assert.Equal(1, reader.WriteMemoryEx(3, 0, "1234", null, Pick(2), 0, 1));

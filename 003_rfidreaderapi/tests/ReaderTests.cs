@@ -1,3 +1,4 @@
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using rfid.reader.api;
@@ -65,6 +66,9 @@ namespace rfid.reader.api.Tests
             Assert.Equal("", reader.GetSetting("p").Substring(1));
             Assert.Equal(0, reader.RestoreSettings("saved"));
             Assert.Equal("27", reader.GetSetting("p").Substring(1));
+            // read again and again while the dispatcher polls the event queue
+            for (Stopwatch watch = Stopwatch.StartNew(); watch.ElapsedMilliseconds < 500; )
+                Assert.Equal("=27", reader.GetSetting("p"));
             Assert.NotEqual(0, reader.RestoreSettings("missing"));
             Assert.Equal("Success", reader.Responses("0"));
             Assert.Equal(0, reader.CarrierWave());
