@@ -40,11 +40,16 @@ namespace rfid.reader.api.Tests
             return new SelectCriteria { countCriteria = 1, pCriteria = new[] { c } };
         }
 
-        /// <summary>Waits for the events of one type that arrived since the last call, until count have come.</summary>
+        /// <summary>
+        /// Waits for the events of one type that arrived since the last call, until count have come.
+        /// Each look comes after a 10 ms wait, so the rest of an operation's events are in before
+        /// the list is cleared.
+        /// </summary>
         protected List<ReaderEventArgs> WaitFor(int type, int count = 1)
         {
             for (int i = 0; i < 200; i++)
             {
+                Thread.Sleep(10);
                 lock (events)
                 {
                     List<ReaderEventArgs> found = events.Where(e => e.Type == type).ToList();
@@ -54,7 +59,6 @@ namespace rfid.reader.api.Tests
                         return found;
                     }
                 }
-                Thread.Sleep(10);
             }
             throw new TimeoutException("no event of type " + type);
         }
