@@ -59,13 +59,13 @@ Public Class Form_MessageBox
         End If
     End Sub
 
-    Private Sub PictureBox2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox_Ok.Click
+    Private Sub PictureBox_Ok_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox_Ok.Click
         MessageBoxResult = 1
         Me.Close()
         Me.Dispose()
     End Sub
 
-    Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox_Cancel.Click
+    Private Sub PictureBox_Cancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox_Cancel.Click
         MessageBoxResult = 0
         Me.Close()
         Me.Dispose()
