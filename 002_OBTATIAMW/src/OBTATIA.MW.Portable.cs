@@ -190,9 +190,9 @@ namespace OBTATIA.MW
                 // Splits each byte into four 2-bit table codes, highest bits first, in the same
                 // order encoding produced them.
                 codeSet += Convert.ToString(((hexNumber & 192) >> 6));
-                codeSet += Convert.ToString(((hexNumber & 048) >> 4));
-                codeSet += Convert.ToString(((hexNumber & 012) >> 2));
-                codeSet += Convert.ToString((hexNumber & 003));
+                codeSet += Convert.ToString(((hexNumber & 48) >> 4));
+                codeSet += Convert.ToString(((hexNumber & 12) >> 2));
+                codeSet += Convert.ToString((hexNumber & 3));
             }
             int sec, fir;
             string result = "";
