@@ -547,7 +547,7 @@ namespace rfid.reader.api
         /// 640 bytes, for event decoding.
         /// </summary>
         private byte[] nBuffer = new byte[4 * 160];
-        OpsParms X = new OpsParms();
+        OpsParms opsParms = new OpsParms();
 
         /// <summary>
         /// Lays out one unmanaged block: an int32 count, then a pointer, then the criteria packed
@@ -588,7 +588,7 @@ namespace rfid.reader.api
 
         /// <summary>
         /// Runs one tag operation. When several flags are set, only the first match in this chain
-        /// runs. Parameters come from the shared field X, which the public wrappers fill just
+        /// runs. Parameters come from the shared field opsParms, which the public wrappers fill just
         /// before calling. A second operation started on another thread before this one returns
         /// overwrites them. Criteria that cannot be marshalled run no operation and return -1.
         /// </summary>
@@ -610,95 +610,95 @@ namespace rfid.reader.api
             }
                 else if ((type & OperationType.RS_READ) > 0)
                 {
-                    rc = Native.RFID_READ_EX(X.bank, X.offset, X.count, wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero);
+                    rc = Native.RFID_READ_EX(opsParms.bank, opsParms.offset, opsParms.count, wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero);
                 }
                     else if ((type & OperationType.RS_WRITE) > 0)
                     {
-                        rc = Native.RFID_WRITE_EX(X.bank, X.offset, X.wsData, wsAccessPassword, bufferPointer, continuous, synchronous);
+                        rc = Native.RFID_WRITE_EX(opsParms.bank, opsParms.offset, opsParms.wsData, wsAccessPassword, bufferPointer, continuous, synchronous);
                     }
                         else if ((type & OperationType.RS_LOCK) > 0)
                         {
-                            rc = Native.RFID_LOCK_EX(X.kill, X.access, X.epc, X.tid, X.user, wsAccessPassword, bufferPointer, continuous, synchronous);
+                            rc = Native.RFID_LOCK_EX(opsParms.kill, opsParms.access, opsParms.epc, opsParms.tid, opsParms.user, wsAccessPassword, bufferPointer, continuous, synchronous);
                         }
                             else if ((type & OperationType.RS_KILL) > 0)
                             {
-                                rc = Native.RFID_KILL_EX(X.wsKillPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                rc = Native.RFID_KILL_EX(opsParms.wsKillPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                             }
                                 else if ((type & OperationType.RS_RT_READ) > 0)
                                 {
                                     //returnEpc = 1
-                                    rc = Native.RFID_REEPC_READ_EX(X.bank, X.offset, X.count, wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero, 1);
+                                    rc = Native.RFID_REEPC_READ_EX(opsParms.bank, opsParms.offset, opsParms.count, wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero, 1);
                                 }
                                     else if ((type & OperationType.RS_RT_WRITE) > 0)
                                     {
                                         //returnEpc = 1
-                                        rc = Native.RFID_REEPC_WRITE_EX(X.bank, X.offset, X.wsData, wsAccessPassword, bufferPointer, continuous, synchronous, 1);
+                                        rc = Native.RFID_REEPC_WRITE_EX(opsParms.bank, opsParms.offset, opsParms.wsData, wsAccessPassword, bufferPointer, continuous, synchronous, 1);
                                     }
                                         else if ((type & OperationType.RS_RT_LOCK) > 0)
                                         {
                                             //returnEpc = 1
-                                            rc = Native.RFID_REEPC_LOCK_EX(X.kill, X.access, X.epc, X.tid, X.user, wsAccessPassword, bufferPointer, continuous, synchronous, 1);
+                                            rc = Native.RFID_REEPC_LOCK_EX(opsParms.kill, opsParms.access, opsParms.epc, opsParms.tid, opsParms.user, wsAccessPassword, bufferPointer, continuous, synchronous, 1);
                                         }
                                             else if ((type & OperationType.RS_RT_KILL) > 0)
                                             {
                                                 //returnEpc = 1
-                                                rc = Native.RFID_REEPC_KILL_EX(X.wsKillPassword, wsAccessPassword, bufferPointer, continuous, synchronous, 1);
+                                                rc = Native.RFID_REEPC_KILL_EX(opsParms.wsKillPassword, wsAccessPassword, bufferPointer, continuous, synchronous, 1);
                                             }
                                                 else if ((type & OperationType.RS_BLOCK_WRITE) > 0)
                                                 {
-                                                    rc = Native.RFID_BLOCK_WRITE_EX(X.bank, X.offset, X.wsData, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                    rc = Native.RFID_BLOCK_WRITE_EX(opsParms.bank, opsParms.offset, opsParms.wsData, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                 }
                                                     else if ((type & OperationType.RS_BLOCK_ERASE) > 0)
                                                     {
-                                                        rc = Native.RFID_BLOCK_ERASE_EX(X.bank, X.offset, X.count, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                        rc = Native.RFID_BLOCK_ERASE_EX(opsParms.bank, opsParms.offset, opsParms.count, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                     }
                                                         else if ((type & OperationType.RS_BLOCK_PERMALOCK) > 0)
                                                         {
-                                                            rc = Native.RFID_BLOCK_PERMALOCK_EX(X.bank, X.BlockPtr , X.BlockRange , X.Action , wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                            rc = Native.RFID_BLOCK_PERMALOCK_EX(opsParms.bank, opsParms.BlockPtr , opsParms.BlockRange , opsParms.Action , wsAccessPassword, bufferPointer, continuous, synchronous);
                                                         }
                                                             else if ((type & OperationType.RS_READ_BLOCK_PERMALOCK) > 0)
                                                             {
-                                                                rc = Native.RFID_READ_BLOCK_PERMALOCK_EX(X.bank, X.BlockPtr , X.BlockRange , wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero);
+                                                                rc = Native.RFID_READ_BLOCK_PERMALOCK_EX(opsParms.bank, opsParms.BlockPtr , opsParms.BlockRange , wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero);
                                                             }
                                                                 else if ((type & OperationType.RS_AREA_READLOCK) > 0)
                                                                 {
-                                                                    rc = Native.RFID_AREA_READLOCK_EX(X.AreaGroupPtr , X.MaskAction, X.wsAreaGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                    rc = Native.RFID_AREA_READLOCK_EX(opsParms.AreaGroupPtr , opsParms.MaskAction, opsParms.wsAreaGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                 }
                                                                     else if ((type & OperationType.RS_AREA_WRITELOCK) > 0)
                                                                     {
-                                                                        rc = Native.RFID_AREA_WRITELOCK_EX(X.AreaGroupPtr , X.MaskAction, X.wsAreaGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                        rc = Native.RFID_AREA_WRITELOCK_EX(opsParms.AreaGroupPtr , opsParms.MaskAction, opsParms.wsAreaGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                     }
                                                                         else if ((type & OperationType.RS_AREA_WRITELOCK_WOPWD) > 0)
                                                                         {
-                                                                            rc = Native.RFID_AREA_WRITELOCK_WOPWD_EX(X.AreaGroupPtr , X.Action, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                            rc = Native.RFID_AREA_WRITELOCK_WOPWD_EX(opsParms.AreaGroupPtr , opsParms.Action, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                         }
                                                                             else if ((type & OperationType.RS_CHANGE_AREAGROUP_PWD) > 0)
                                                                             {
-                                                                                rc = Native.RFID_CHANGE_AREAGROUP_PWD_EX(X.AreaGroupPtr , X.wsNewAreaGroupPassword, X.wsCurrentAreaGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                                rc = Native.RFID_CHANGE_AREAGROUP_PWD_EX(opsParms.AreaGroupPtr , opsParms.wsNewAreaGroupPassword, opsParms.wsCurrentAreaGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                             }
                                                                                 else if ((type & OperationType.RS_BURST_WRITE) > 0)
                                                                                 {
-                                                                                    rc = Native.RFID_BURST_WRITE_EX(X.bank, X.offset, X.wsData, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                                    rc = Native.RFID_BURST_WRITE_EX(opsParms.bank, opsParms.offset, opsParms.wsData, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                                 }
                                                                                     else if ((type & OperationType.RS_BURST_ERASE) > 0)
                                                                                     {
-                                                                                        rc = Native.RFID_BURST_ERASE_EX(X.bank, X.offset, X.count, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                                        rc = Native.RFID_BURST_ERASE_EX(opsParms.bank, opsParms.offset, opsParms.count, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                                     }
                                                                                         else if ((type & OperationType.RS_CHANGE_WORDLOCK) > 0)
                                                                                         {
-                                                                                            rc = Native.RFID_CHANGE_WORDLOCK_EX(X.bank, X.offset, X.MaskAction, X.wsBlockGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                                            rc = Native.RFID_CHANGE_WORDLOCK_EX(opsParms.bank, opsParms.offset, opsParms.MaskAction, opsParms.wsBlockGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                                         }
                                                                                             else if ((type & OperationType.RS_CHANGE_BLOCKLOCK) > 0)
                                                                                             {
-                                                                                                rc = Native.RFID_CHANGE_BLOCKLOCK_EX(X.BlockGroupPtr , X.MaskAction, X.wsBlockGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                                                rc = Native.RFID_CHANGE_BLOCKLOCK_EX(opsParms.BlockGroupPtr , opsParms.MaskAction, opsParms.wsBlockGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                                             }
                                                                                                 else if ((type & OperationType.RS_READ_BLOCKLOCK) > 0)
                                                                                                 {
-                                                                                                    rc = Native.RFID_READ_BLOCKLOCK_EX(X.BlockGroupPtr , wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero);
+                                                                                                    rc = Native.RFID_READ_BLOCKLOCK_EX(opsParms.BlockGroupPtr , wsAccessPassword, bufferPointer, continuous, synchronous, IntPtr.Zero);
                                                                                                 }
                                                                                                     else if ((type & OperationType.RS_CHANGE_BLOCKGROUP_PWD) > 0)
                                                                                                     {
-                                                                                                        rc = Native.RFID_CHANGE_BLOCKGROUP_PWD_EX(X.BlockGroupPtr, X.wsNewBlockGroupPassword, X.wsCurrentBlockGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
+                                                                                                        rc = Native.RFID_CHANGE_BLOCKGROUP_PWD_EX(opsParms.BlockGroupPtr, opsParms.wsNewBlockGroupPassword, opsParms.wsCurrentBlockGroupPassword, wsAccessPassword, bufferPointer, continuous, synchronous);
                                                                                                     }
                                                                                                         else if ((type & OperationType.RS_CRITERIA) > 0)
                                                                                                         {
@@ -738,47 +738,47 @@ namespace rfid.reader.api
         public int ReadMemoryEx(int bank, int offset, int count, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, ref String szSyncData)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.count = count;
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.count = count;
             return TagProtocolOps(OperationType.RS_READ, wsAccessPassword, pCriteria, continuous, synchronous, ref szSyncData);
         }
 
         public int WriteMemoryEx(int bank, int offset, String wsData, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.wsData = wsData;
-            // Operations that return no data pass X.szSyncData as a scratch target for the
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.wsData = wsData;
+            // Operations that return no data pass opsParms.szSyncData as a scratch target for the
             // synchronous result.
-            return TagProtocolOps(OperationType.RS_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            return TagProtocolOps(OperationType.RS_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int LockMemoryEx(int kill, int access, int epc, int tid, int user, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.kill = kill;
-            X.access = access;
-            X.epc = epc;
-            X.tid = tid;
-            X.user = user;
-            return TagProtocolOps(OperationType.RS_LOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.kill = kill;
+            opsParms.access = access;
+            opsParms.epc = epc;
+            opsParms.tid = tid;
+            opsParms.user = user;
+            return TagProtocolOps(OperationType.RS_LOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int KillMemoryEx(String wsKillPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.wsKillPassword = wsKillPassword;
-            return TagProtocolOps(OperationType.RS_KILL, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.wsKillPassword = wsKillPassword;
+            return TagProtocolOps(OperationType.RS_KILL, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ReEpcReadMemoryEx(int bank, int offset, int count, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, ref String szSyncData, [In] int returnEpc)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.count = count;
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.count = count;
             // Any returnEpc other than 1 runs the plain operation without returning the EPC.
             if (returnEpc == 1)
                 return TagProtocolOps(OperationType.RS_RT_READ, wsAccessPassword, pCriteria, continuous, synchronous, ref szSyncData);
@@ -788,34 +788,34 @@ namespace rfid.reader.api
         public int ReEpcWriteMemoryEx(int bank, int offset, String wsData, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, [In] int returnEpc)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.wsData = wsData;
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.wsData = wsData;
             if (returnEpc == 1)
-                return TagProtocolOps(OperationType.RS_RT_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
-            return TagProtocolOps(OperationType.RS_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+                return TagProtocolOps(OperationType.RS_RT_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
+            return TagProtocolOps(OperationType.RS_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ReEpcLockMemoryEx(int kill, int access, int epc, int tid, int user, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, [In] int returnEpc)
         {
-            X.kill = kill;
-            X.access = access;
-            X.epc = epc;
-            X.tid = tid;
-            X.user = user;
+            opsParms.kill = kill;
+            opsParms.access = access;
+            opsParms.epc = epc;
+            opsParms.tid = tid;
+            opsParms.user = user;
             if (returnEpc == 1)
-                return TagProtocolOps(OperationType.RS_RT_LOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
-            return TagProtocolOps(OperationType.RS_LOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+                return TagProtocolOps(OperationType.RS_RT_LOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
+            return TagProtocolOps(OperationType.RS_LOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ReEpcKillMemoryEx(String wsKillPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, [In] int returnEpc)
         {
-            X.wsKillPassword = wsKillPassword;
+            opsParms.wsKillPassword = wsKillPassword;
             if (returnEpc == 1)
-                return TagProtocolOps(OperationType.RS_RT_KILL, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
-            return TagProtocolOps(OperationType.RS_KILL, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+                return TagProtocolOps(OperationType.RS_RT_KILL, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
+            return TagProtocolOps(OperationType.RS_KILL, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
 
@@ -823,126 +823,126 @@ namespace rfid.reader.api
         public int BlockWriteMemoryEx(int bank, int offset, String wsData, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.wsData = wsData;
-            return TagProtocolOps(OperationType.RS_BLOCK_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.wsData = wsData;
+            return TagProtocolOps(OperationType.RS_BLOCK_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int BlockEraseMemoryEx(int bank, int offset, int count, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.count = count;
-            return TagProtocolOps(OperationType.RS_BLOCK_ERASE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.count = count;
+            return TagProtocolOps(OperationType.RS_BLOCK_ERASE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int BlockPermaLockEx(int bank, int BlockPtr, int BlockRange, UInt32 Action, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.BlockPtr = BlockPtr;
-            X.BlockRange = BlockRange;
-            X.Action = Action;
-            return TagProtocolOps(OperationType.RS_BLOCK_PERMALOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.bank = bank;
+            opsParms.BlockPtr = BlockPtr;
+            opsParms.BlockRange = BlockRange;
+            opsParms.Action = Action;
+            return TagProtocolOps(OperationType.RS_BLOCK_PERMALOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ReadBlockPermaLockEx(int bank, int BlockPtr, int BlockRange, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, ref String szSyncData)
         {
-            X.bank = bank;
-            X.BlockPtr = BlockPtr;
-            X.BlockRange = BlockRange;
+            opsParms.bank = bank;
+            opsParms.BlockPtr = BlockPtr;
+            opsParms.BlockRange = BlockRange;
             return TagProtocolOps(OperationType.RS_READ_BLOCK_PERMALOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref szSyncData);
         }
 
         public int AreaReadLock(int AreaGroupPtr, UInt32 MaskAction, String wsAreaGroupPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.AreaGroupPtr = AreaGroupPtr;
-            X.MaskAction = MaskAction;
-            X.wsAreaGroupPassword = wsAreaGroupPassword;
-            return TagProtocolOps(OperationType.RS_AREA_READLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.AreaGroupPtr = AreaGroupPtr;
+            opsParms.MaskAction = MaskAction;
+            opsParms.wsAreaGroupPassword = wsAreaGroupPassword;
+            return TagProtocolOps(OperationType.RS_AREA_READLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int AreaWriteLock(int AreaGroupPtr, UInt32 MaskAction, String wsAreaGroupPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.AreaGroupPtr = AreaGroupPtr;
-            X.MaskAction = MaskAction;
-            X.wsAreaGroupPassword = wsAreaGroupPassword;
-            return TagProtocolOps(OperationType.RS_AREA_WRITELOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.AreaGroupPtr = AreaGroupPtr;
+            opsParms.MaskAction = MaskAction;
+            opsParms.wsAreaGroupPassword = wsAreaGroupPassword;
+            return TagProtocolOps(OperationType.RS_AREA_WRITELOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int AreaWriteLockwoPwd(int AreaGroupPtr, UInt32 Action, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.AreaGroupPtr = AreaGroupPtr;
-            X.Action = Action;
-            return TagProtocolOps(OperationType.RS_AREA_WRITELOCK_WOPWD, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.AreaGroupPtr = AreaGroupPtr;
+            opsParms.Action = Action;
+            return TagProtocolOps(OperationType.RS_AREA_WRITELOCK_WOPWD, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ChgAreaGroupPwd(int AreaGroupPtr, String wsNewAreaGroupPassword, String wsCurrentAreaGroupPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.AreaGroupPtr = AreaGroupPtr;
-            X.wsNewAreaGroupPassword = wsNewAreaGroupPassword;
-            X.wsCurrentAreaGroupPassword = wsCurrentAreaGroupPassword;
-            return TagProtocolOps(OperationType.RS_CHANGE_AREAGROUP_PWD, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.AreaGroupPtr = AreaGroupPtr;
+            opsParms.wsNewAreaGroupPassword = wsNewAreaGroupPassword;
+            opsParms.wsCurrentAreaGroupPassword = wsCurrentAreaGroupPassword;
+            return TagProtocolOps(OperationType.RS_CHANGE_AREAGROUP_PWD, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int BurstWrite(int bank, int offset, String wsData, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.wsData = wsData;
-            return TagProtocolOps(OperationType.RS_BURST_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.wsData = wsData;
+            return TagProtocolOps(OperationType.RS_BURST_WRITE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int BurstErase(int bank, int offset, int count, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.count = count;
-            return TagProtocolOps(OperationType.RS_BURST_ERASE, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.count = count;
+            return TagProtocolOps(OperationType.RS_BURST_ERASE, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ChgWordLock(int bank, int offset, UInt32 MaskAction, String wsBlockGroupPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.bank = bank;
-            X.offset = offset;
-            X.MaskAction = MaskAction;
-            X.wsBlockGroupPassword = wsBlockGroupPassword;
-            return TagProtocolOps(OperationType.RS_CHANGE_WORDLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.bank = bank;
+            opsParms.offset = offset;
+            opsParms.MaskAction = MaskAction;
+            opsParms.wsBlockGroupPassword = wsBlockGroupPassword;
+            return TagProtocolOps(OperationType.RS_CHANGE_WORDLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ChgBlockLock(int BlockGroupPtr, UInt32 MaskAction, String wsBlockGroupPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.BlockGroupPtr = BlockGroupPtr;
-            X.MaskAction = MaskAction;
-            X.wsBlockGroupPassword = wsBlockGroupPassword;
-            return TagProtocolOps(OperationType.RS_CHANGE_BLOCKLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.BlockGroupPtr = BlockGroupPtr;
+            opsParms.MaskAction = MaskAction;
+            opsParms.wsBlockGroupPassword = wsBlockGroupPassword;
+            return TagProtocolOps(OperationType.RS_CHANGE_BLOCKLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int ReadBlockLock(int BlockGroupPtr, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous, ref String szSyncData)
         {
-            X.BlockGroupPtr = BlockGroupPtr;
+            opsParms.BlockGroupPtr = BlockGroupPtr;
             return TagProtocolOps(OperationType.RS_READ_BLOCKLOCK, wsAccessPassword, pCriteria, continuous, synchronous, ref szSyncData);
         }
 
         public int ChgBlockGroupPwd(int BlockGroupPtr, String wsNewBlockGroupPassword, String wsCurrentBlockGroupPassword, String wsAccessPassword,
             [In] SelectCriteria pCriteria, [In] int continuous, [In] int synchronous)
         {
-            X.BlockGroupPtr = BlockGroupPtr;
-            X.wsNewBlockGroupPassword = wsNewBlockGroupPassword;
-            X.wsCurrentBlockGroupPassword = wsCurrentBlockGroupPassword;
-            return TagProtocolOps(OperationType.RS_CHANGE_BLOCKGROUP_PWD, wsAccessPassword, pCriteria, continuous, synchronous, ref X.szSyncData);
+            opsParms.BlockGroupPtr = BlockGroupPtr;
+            opsParms.wsNewBlockGroupPassword = wsNewBlockGroupPassword;
+            opsParms.wsCurrentBlockGroupPassword = wsCurrentBlockGroupPassword;
+            return TagProtocolOps(OperationType.RS_CHANGE_BLOCKGROUP_PWD, wsAccessPassword, pCriteria, continuous, synchronous, ref opsParms.szSyncData);
         }
 
         public int Inventory(String szMask)
