@@ -168,8 +168,7 @@ namespace rfid.reader.api
         private unsafe String MakeString(IntPtr szNullTerminated)
         {
             int len = 0;
-            void* pp = szNullTerminated.ToPointer();
-            byte* p = (byte*)pp;
+            byte* p = (byte*)szNullTerminated.ToPointer();
             int i = 0;
             while (p[i++] != 0)
                 len++;
@@ -559,13 +558,12 @@ namespace rfid.reader.api
             bool bOk = true;
             // A count larger than the array is rejected before allocating. lpBufPtr is then left
             // unchanged, and TagProtocolOps runs no operation.
-            if (((long)pCriteria.countCriteria) > pCriteria.pCriteria.Length)
+            if (pCriteria.countCriteria > pCriteria.pCriteria.Length)
                 return false;
 
             try
             {
-                int nOffset = 0;
-                int nSize = nOffset + Marshal.SizeOf(Type.GetType("rfid.reader.api.SelectCriterion"));
+                int nSize = Marshal.SizeOf(typeof(SelectCriterion));
 
                 // The size is computed in long so that count * element size is not evaluated in 32
                 // bits before the final cast.
@@ -573,9 +571,9 @@ namespace rfid.reader.api
                 Marshal.WriteInt32(lpBufPtr, 0, (int)pCriteria.countCriteria);
                 Marshal.WriteIntPtr(new IntPtr(((long)lpBufPtr) + 4), new IntPtr(((long)lpBufPtr) + 4 + IntPtr.Size));
 
-                for (int i = 0; i < ((long)pCriteria.countCriteria); ++i)
+                for (int i = 0; i < pCriteria.countCriteria; ++i)
                 {
-                    IntPtr adrCrit = new IntPtr(((long)lpBufPtr) + 4 + IntPtr.Size + nOffset + nSize * i);
+                    IntPtr adrCrit = new IntPtr(((long)lpBufPtr) + 4 + IntPtr.Size + nSize * i);
                     Marshal.StructureToPtr(pCriteria.pCriteria[i], adrCrit, false);
                 }
             }
